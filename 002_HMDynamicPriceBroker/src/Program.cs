@@ -272,7 +272,8 @@ namespace HM_Dynamic_Price_Broker
 
                     if (lineItemPair.Key == "OrderLineItemList")
                     {
-                        dynamic[] lineItemArray = lineItemPair.Value; //Anet's input : LineItems are Array of type CGAAAA
+                        // Mono's serializer gives an ArrayList where .NET gives object[], so the items are copied into an array.
+                        dynamic[] lineItemArray = ((System.Collections.IEnumerable)lineItemPair.Value).Cast<dynamic>().ToArray(); //Anet's input : LineItems are Array of type CGAAAA
 
                         // The original items are kept in a copy because the dictionary entry they
                         // came from is removed and replaced on each pass.
