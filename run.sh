@@ -2,12 +2,17 @@
 # The repository's one entry point (see README.md):
 #   ./run.sh test                                   install what is missing, build every part, run all tests
 #   ./run.sh broker LOG INPUT PRESERVED [INPREFIX OUTPREFIX ENDPOINT]
+#   ./run.sh sif-example [INI SIF]                   CreateSifDatabase on the example's or your files
 set -euo pipefail
+START=$(pwd)
 cd "$(dirname "$0")"
 ROOT=$(pwd)
 export MONO_IOMAP=all DOTNET_CLI_TELEMETRY_OPTOUT=1 DOTNET_NOLOGO=1
 XUNIT=~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe
 BROKER=002_HMDynamicPriceBroker/src/bin/Release/net48/HMDynamicPriceBroker.exe
+SIF_EXAMPLE=003_SifDataBase/example/bin/Release/net48/SifExample.exe
+TESTS="002_HMDynamicPriceBroker/tests/bin/Release/net48/HMDynamicPriceBroker.Tests.dll
+       003_SifDataBase/tests/bin/Release/net48/SifDataBase.Tests.dll"
 
 install() {
   if ! command -v mono >/dev/null || ! command -v Xvfb >/dev/null || ! command -v gcc >/dev/null; then
@@ -16,9 +21,10 @@ install() {
   fi
 }
 
+# Builds the projects given (each builds what it references).
 build() {
   install
-  for project in 002_HMDynamicPriceBroker/tests/HMDynamicPriceBroker.Tests.csproj; do
+  for project in "$@"; do
     dotnet build -c Release -v q -nologo "$project" > /tmp/build.out 2>&1 || { cat /tmp/build.out; echo "build failed: $project"; exit 1; }
   done
 }
@@ -26,9 +32,10 @@ build() {
 free_port() { python3 -c 'import socket; s=socket.socket(); s.bind(("127.0.0.1",0)); print(s.getsockname()[1])'; }
 
 run_tests() {
-  build
+  build 002_HMDynamicPriceBroker/tests/HMDynamicPriceBroker.Tests.csproj 003_SifDataBase/tests/SifDataBase.Tests.vbproj \
+    003_SifDataBase/example/SifExample.vbproj
   local passed=0 failed=0 status=0 dll line
-  for dll in 002_HMDynamicPriceBroker/tests/bin/Release/net48/HMDynamicPriceBroker.Tests.dll; do
+  for dll in $TESTS; do
     mono "$XUNIT" "$dll" -noshadow > /tmp/xunit.out 2>&1 || status=1
     cat /tmp/xunit.out
     line=$(grep -E "Total: [0-9]+" /tmp/xunit.out | tail -1) || status=1
@@ -41,18 +48,42 @@ run_tests() {
 
 run_broker() {
   [ $# -ge 3 ] || { echo "usage: ./run.sh broker LOG INPUT PRESERVED [INPREFIX OUTPREFIX ENDPOINT]"; exit 2; }
-  [ -f "$BROKER" ] || build
+  build 002_HMDynamicPriceBroker/src/HMDynamicPriceBroker.csproj
+  cd "$START"
   local port; port=$(free_port)
-  python3 stubs/pricing/pricing_server.py --port "$port" & STUB=$!
+  python3 "$ROOT/stubs/pricing/pricing_server.py" --port "$port" & STUB=$!
   trap 'kill $STUB 2>/dev/null || true' EXIT
   sleep 1
   # The broker joins its folders and file names without a separator, so each folder ends with one.
-  mono "$BROKER" "$1" "${2%/}/" "${3%/}/" "${4:-HM_DYN_PRICE_FETCH_INPUT}" "${5:-HM_DYN_PRICE_FETCH_OUTPUT}" \
+  mono "$ROOT/$BROKER" "$1" "${2%/}/" "${3%/}/" "${4:-HM_DYN_PRICE_FETCH_INPUT}" "${5:-HM_DYN_PRICE_FETCH_OUTPUT}" \
     "${6:-http://127.0.0.1:$port/price}"
+}
+
+# Relative paths are taken from the folder the command was started in.
+run_sif_example() {
+  build 003_SifDataBase/example/SifExample.vbproj
+  local ini=${1:-} sif=${2:-}
+  if [ -z "$ini" ]; then cd 003_SifDataBase/example; ini=sample.ini; sif=sample.sif; else cd "$START"; fi
+  export TEMP=${TEMP:-/tmp}
+  with_display mono "$ROOT/$SIF_EXAMPLE" "$ini" "$sif"
+}
+
+# Runs the command on the DISPLAY there is, or on an Xvfb started for it (message boxes need one).
+with_display() {
+  if [ -z "${DISPLAY:-}" ]; then
+    local n=57
+    while [ -e /tmp/.X$n-lock ]; do n=$((n + 1)); done
+    Xvfb :$n -screen 0 1024x768x24 >/dev/null 2>&1 & XVFB=$!
+    trap 'kill $XVFB 2>/dev/null || true' EXIT
+    export DISPLAY=:$n
+    sleep 1
+  fi
+  "$@"
 }
 
 case "${1:-}" in
   test) run_tests ;;
   broker) shift; run_broker "$@" ;;
-  *) sed -n 2,5p "$0"; exit 2 ;;
+  sif-example) shift; run_sif_example "$@" ;;
+  *) sed -n 2,6p "$0"; exit 2 ;;
 esac

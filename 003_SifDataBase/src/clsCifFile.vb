@@ -242,6 +242,7 @@ Public Class clsCifFile
             SalesManCnt = -1
             DealerCnt = -1
             AddChargeCnt = -1
+            totalAdditionalCharge = 0
 
             ' The three street lines D2 to D4 and P2 to P4 write fixed indexes 0 to 2, so these
             ' arrays are sized before parsing.

@@ -1555,11 +1555,11 @@ Public Class clsCreateSifDataSet
         Try
             OleDbConn.Open()
             With cCif
-                ' Rows are written only when SalesManCnt is above zero. Indexes 0 through
-                ' SalesManCnt are then inserted with ID set to the index plus 1, so a SalesManCnt
+                ' SalesManCnt is the highest index, -1 when there is none. Indexes 0 through
+                ' SalesManCnt are inserted with ID set to the index plus 1, so a SalesManCnt
                 ' of 2 writes IDs 1, 2 and 3. CIF_ID is 1 to match the single row of the CIF
                 ' table, which the foreign key requires.
-                If .SalesManCnt > 0 Then
+                If .SalesManCnt >= 0 Then
                     For i As Integer = 0 To .SalesManCnt
                         SQLstr = "INSERT INTO " & tblName & " (ID, CIF_ID, " & .CIF_KX & ", " & .CIF_LX & ")" _
                             & " VALUES ('" & i + 1 & "','" & 1 & "','" & SqlText(.cifValue.CIF_KX(i)) _
@@ -1585,10 +1585,9 @@ Public Class clsCreateSifDataSet
         Try
             OleDbConn.Open()
             With cCif
-                ' Dealers follow the same rule as salesmen. Nothing is written unless DealerCnt is
-                ' above zero, then indexes 0 through DealerCnt get IDs 1 upward. CIF_ID 1 must
-                ' already exist in the CIF table.
-                If .DealerCnt > 0 Then
+                ' Dealers follow the same rule as salesmen: indexes 0 through DealerCnt get IDs 1
+                ' upward. CIF_ID 1 must already exist in the CIF table.
+                If .DealerCnt >= 0 Then
                     For i As Integer = 0 To .DealerCnt
                         SQLstr = "INSERT INTO " & tblName & " (ID, CIF_ID, " & .CIF_UX & ", " & .CIF_VX & ")" _
                             & " VALUES ('" & i + 1 & "','" & 1 & "','" & SqlText(.cifValue.CIF_UX(i)) _
