@@ -1,23 +1,31 @@
 #!/usr/bin/env bash
 # The repository's one entry point (see README.md):
 #   ./run.sh test                                   install what is missing, build every part, run all tests
+#   ./run.sh pmsymreq [/partpreview CODE CATALOG PART]   the symbol change request form
 #   ./run.sh broker LOG INPUT PRESERVED [INPREFIX OUTPREFIX ENDPOINT]
-#   ./run.sh sif-example [INI SIF]                   CreateSifDatabase on the example's or your files
+#   ./run.sh sif-example [INI SIF]                  CreateSifDatabase on the example's or your files
 set -euo pipefail
 START=$(pwd)
 cd "$(dirname "$0")"
 ROOT=$(pwd)
 export MONO_IOMAP=all DOTNET_CLI_TELEMETRY_OPTOUT=1 DOTNET_NOLOGO=1
 XUNIT=~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe
+PMSYMREQ=001_pmsymreq/src/bin/Release/net48/pmsymreq.exe
 BROKER=002_HMDynamicPriceBroker/src/bin/Release/net48/HMDynamicPriceBroker.exe
 SIF_EXAMPLE=003_SifDataBase/example/bin/Release/net48/SifExample.exe
-TESTS="002_HMDynamicPriceBroker/tests/bin/Release/net48/HMDynamicPriceBroker.Tests.dll
+TESTS="001_pmsymreq/tests/bin/Release/net48/pmsymreq.Tests.dll
+       002_HMDynamicPriceBroker/tests/bin/Release/net48/HMDynamicPriceBroker.Tests.dll
        003_SifDataBase/tests/bin/Release/net48/SifDataBase.Tests.dll"
 
+# Processes started here (stand-ins, Xvfb) end with the command.
+STARTED=""
+trap 'for pid in $STARTED; do kill $pid 2>/dev/null || true; done' EXIT
+
 install() {
-  if ! command -v mono >/dev/null || ! command -v Xvfb >/dev/null || ! command -v gcc >/dev/null; then
+  if ! command -v mono >/dev/null || ! command -v Xvfb >/dev/null || ! command -v gcc >/dev/null \
+     || ! command -v openssl >/dev/null || ! command -v cert-sync >/dev/null; then
     apt-get update -qq
-    DEBIAN_FRONTEND=noninteractive apt-get install -y -qq mono-complete xvfb gcc >/dev/null
+    DEBIAN_FRONTEND=noninteractive apt-get install -y -qq mono-complete xvfb gcc openssl ca-certificates >/dev/null
   fi
 }
 
@@ -31,12 +39,30 @@ build() {
 
 free_port() { python3 -c 'import socket; s=socket.socket(); s.bind(("127.0.0.1",0)); print(s.getsockname()[1])'; }
 
+# Uses the DISPLAY there is, or starts an Xvfb (forms and message boxes need one).
+need_display() {
+  if [ -z "${DISPLAY:-}" ]; then
+    local n=57
+    while [ -e /tmp/.X$n-lock ]; do n=$((n + 1)); done
+    Xvfb :$n -screen 0 1024x768x24 >/dev/null 2>&1 & STARTED="$STARTED $!"
+    export DISPLAY=:$n
+    sleep 1
+  fi
+}
+
+start_symbol_service() { STARTED="$STARTED $(stubs/symbolservice/start.sh)"; }
+
 run_tests() {
-  build 002_HMDynamicPriceBroker/tests/HMDynamicPriceBroker.Tests.csproj 003_SifDataBase/tests/SifDataBase.Tests.vbproj \
-    003_SifDataBase/example/SifExample.vbproj
-  local passed=0 failed=0 status=0 dll line
+  build 001_pmsymreq/tests/pmsymreq.Tests.vbproj 002_HMDynamicPriceBroker/tests/HMDynamicPriceBroker.Tests.csproj \
+    003_SifDataBase/tests/SifDataBase.Tests.vbproj 003_SifDataBase/example/SifExample.vbproj
+  need_display
+  export SYMBOL_RECORD; SYMBOL_RECORD=$(mktemp)
+  start_symbol_service
+  local passed=0 failed=0 status=0 dll line home
   for dll in $TESTS; do
-    mono "$XUNIT" "$dll" -noshadow > /tmp/xunit.out 2>&1 || status=1
+    # A home of its own keeps the tests' registry entries (Mono keeps them under ~/.mono) apart.
+    home=$(mktemp -d)
+    HOME=$home mono "$XUNIT" "$dll" -noshadow > /tmp/xunit.out 2>&1 || status=1
     cat /tmp/xunit.out
     line=$(grep -E "Total: [0-9]+" /tmp/xunit.out | tail -1) || status=1
     passed=$((passed + $(sed -E 's/.*Total: ([0-9]+), Errors: ([0-9]+), Failed: ([0-9]+), Skipped: ([0-9]+).*/\1-\2-\3-\4/' <<<"$line")))
@@ -46,13 +72,23 @@ run_tests() {
   return $status
 }
 
+# The sample PSSymbolsPointer.ini and PSSymbolsInstalled.ini go where the form looks
+# (CommonApplicationData is /usr/share under Mono), unless files are there already.
+run_pmsymreq() {
+  build 001_pmsymreq/src/pmsymreq.vbproj
+  mkdir -p /usr/share/LanleVel
+  cp -n 001_pmsymreq/sample/PSSymbolsPointer.ini 001_pmsymreq/sample/PSSymbolsInstalled.ini /usr/share/LanleVel/
+  start_symbol_service
+  need_display
+  mono "$PMSYMREQ" "$@"
+}
+
 run_broker() {
   [ $# -ge 3 ] || { echo "usage: ./run.sh broker LOG INPUT PRESERVED [INPREFIX OUTPREFIX ENDPOINT]"; exit 2; }
   build 002_HMDynamicPriceBroker/src/HMDynamicPriceBroker.csproj
   cd "$START"
   local port; port=$(free_port)
-  python3 "$ROOT/stubs/pricing/pricing_server.py" --port "$port" & STUB=$!
-  trap 'kill $STUB 2>/dev/null || true' EXIT
+  python3 "$ROOT/stubs/pricing/pricing_server.py" --port "$port" & STARTED="$STARTED $!"
   sleep 1
   # The broker joins its folders and file names without a separator, so each folder ends with one.
   mono "$ROOT/$BROKER" "$1" "${2%/}/" "${3%/}/" "${4:-HM_DYN_PRICE_FETCH_INPUT}" "${5:-HM_DYN_PRICE_FETCH_OUTPUT}" \
@@ -65,25 +101,14 @@ run_sif_example() {
   local ini=${1:-} sif=${2:-}
   if [ -z "$ini" ]; then cd 003_SifDataBase/example; ini=sample.ini; sif=sample.sif; else cd "$START"; fi
   export TEMP=${TEMP:-/tmp}
-  with_display mono "$ROOT/$SIF_EXAMPLE" "$ini" "$sif"
-}
-
-# Runs the command on the DISPLAY there is, or on an Xvfb started for it (message boxes need one).
-with_display() {
-  if [ -z "${DISPLAY:-}" ]; then
-    local n=57
-    while [ -e /tmp/.X$n-lock ]; do n=$((n + 1)); done
-    Xvfb :$n -screen 0 1024x768x24 >/dev/null 2>&1 & XVFB=$!
-    trap 'kill $XVFB 2>/dev/null || true' EXIT
-    export DISPLAY=:$n
-    sleep 1
-  fi
-  "$@"
+  need_display
+  mono "$ROOT/$SIF_EXAMPLE" "$ini" "$sif"
 }
 
 case "${1:-}" in
   test) run_tests ;;
+  pmsymreq) shift; run_pmsymreq "$@" ;;
   broker) shift; run_broker "$@" ;;
   sif-example) shift; run_sif_example "$@" ;;
-  *) sed -n 2,6p "$0"; exit 2 ;;
+  *) sed -n 2,7p "$0"; exit 2 ;;
 esac
