@@ -17,9 +17,10 @@ TESTS="001_pmsymreq/tests/bin/Release/net48/pmsymreq.Tests.dll
        002_HMDynamicPriceBroker/tests/bin/Release/net48/HMDynamicPriceBroker.Tests.dll
        003_SifDataBase/tests/bin/Release/net48/SifDataBase.Tests.dll"
 
-# Processes started here (stand-ins, Xvfb) end with the command.
+# Processes started here (stand-ins, Xvfb) end with the command, and its scratch folder goes.
 STARTED=""
-trap 'for pid in $STARTED; do kill $pid 2>/dev/null || true; done' EXIT
+SCRATCH=$(mktemp -d)
+trap 'for pid in $STARTED; do kill $pid 2>/dev/null || true; done; rm -rf "$SCRATCH"' EXIT
 
 install() {
   if ! command -v mono >/dev/null || ! command -v Xvfb >/dev/null || ! command -v gcc >/dev/null \
@@ -33,7 +34,7 @@ install() {
 build() {
   install
   for project in "$@"; do
-    dotnet build -c Release -v q -nologo "$project" > /tmp/build.out 2>&1 || { cat /tmp/build.out; echo "build failed: $project"; exit 1; }
+    dotnet build -c Release -v q -nologo "$project" > "$SCRATCH/build.out" 2>&1 || { cat "$SCRATCH/build.out"; echo "build failed: $project"; exit 1; }
   done
 }
 
@@ -56,15 +57,15 @@ run_tests() {
   build 001_pmsymreq/tests/pmsymreq.Tests.vbproj 002_HMDynamicPriceBroker/tests/HMDynamicPriceBroker.Tests.csproj \
     003_SifDataBase/tests/SifDataBase.Tests.vbproj 003_SifDataBase/example/SifExample.vbproj
   need_display
-  export SYMBOL_RECORD; SYMBOL_RECORD=$(mktemp)
+  export SYMBOL_RECORD=$SCRATCH/symbol-requests.txt
   start_symbol_service
   local passed=0 failed=0 status=0 dll line home
   for dll in $TESTS; do
     # A home of its own keeps the tests' registry entries (Mono keeps them under ~/.mono) apart.
-    home=$(mktemp -d)
-    HOME=$home mono "$XUNIT" "$dll" -noshadow > /tmp/xunit.out 2>&1 || status=1
-    cat /tmp/xunit.out
-    line=$(grep -E "Total: [0-9]+" /tmp/xunit.out | tail -1) || status=1
+    home=$(mktemp -d -p "$SCRATCH")
+    HOME=$home mono "$XUNIT" "$dll" -noshadow > "$SCRATCH/xunit.out" 2>&1 || status=1
+    cat "$SCRATCH/xunit.out"
+    line=$(grep -E "Total: [0-9]+" "$SCRATCH/xunit.out" | tail -1) || status=1
     passed=$((passed + $(sed -E 's/.*Total: ([0-9]+), Errors: ([0-9]+), Failed: ([0-9]+), Skipped: ([0-9]+).*/\1-\2-\3-\4/' <<<"$line")))
     failed=$((failed + $(sed -E 's/.*Errors: ([0-9]+), Failed: ([0-9]+).*/\1+\2/' <<<"$line")))
   done

@@ -1,5 +1,3 @@
-Imports Microsoft.Win32
-
 ' The form reads one machine-wide pointer file and the user's registry, so the tests run one at a time.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
