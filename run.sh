@@ -61,9 +61,9 @@ run_tests() {
   start_symbol_service
   local passed=0 failed=0 status=0 dll line home
   for dll in $TESTS; do
-    # A home of its own keeps the tests' registry entries (Mono keeps them under ~/.mono) apart.
+    # A home of its own keeps the tests' registry entries (Mono keeps them under ~/.mono) and temp files apart.
     home=$(mktemp -d -p "$SCRATCH")
-    HOME=$home mono "$XUNIT" "$dll" -noshadow > "$SCRATCH/xunit.out" 2>&1 || status=1
+    HOME=$home TMPDIR=$home mono "$XUNIT" "$dll" -noshadow > "$SCRATCH/xunit.out" 2>&1 || status=1
     cat "$SCRATCH/xunit.out"
     line=$(grep -E "Total: [0-9]+" "$SCRATCH/xunit.out" | tail -1) || status=1
     passed=$((passed + $(sed -E 's/.*Total: ([0-9]+), Errors: ([0-9]+), Failed: ([0-9]+), Skipped: ([0-9]+).*/\1-\2-\3-\4/' <<<"$line")))
