@@ -16,7 +16,7 @@ namespace HMDynamicPriceBroker.Tests
     {
         public const string InputPrefix = "HM_DYN_PRICE_FETCH_INPUT";
         public readonly string Root, InputFolder, PreservedFolder, LogPath;
-        public string EndPoint;
+        public readonly string EndPoint;
         Process stub;
 
         public BrokerTestRun()

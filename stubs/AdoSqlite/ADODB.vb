@@ -17,19 +17,14 @@ Namespace ADODB
         End Function
 
         ''' <summary>Opens the file with foreign keys enforced, as Jet enforces them.</summary>
-        Friend Shared Function OpenSqlite(ByVal connectionString As String) As SqliteConnection
-            Dim path As String = DataSource(connectionString)
+        Public Sub Open(ByVal ConnectionString As String)
+            Dim path As String = DataSource(ConnectionString)
             If Not IO.File.Exists(path) Then Throw New IO.FileNotFoundException("Could not find file '" & path & "'.")
-            Dim conn As New SqliteConnection("Data Source=" & path)
-            conn.Open()
-            Using pragma As New SqliteCommand("PRAGMA foreign_keys = ON", conn)
+            Sqlite = New SqliteConnection("Data Source=" & path)
+            Sqlite.Open()
+            Using pragma As New SqliteCommand("PRAGMA foreign_keys = ON", Sqlite)
                 pragma.ExecuteNonQuery()
             End Using
-            Return conn
-        End Function
-
-        Public Sub Open(ByVal ConnectionString As String)
-            Sqlite = OpenSqlite(ConnectionString)
         End Sub
 
         Public Sub Close()

@@ -6,21 +6,21 @@ Namespace Global.System.Data.OleDb
         Binary = 128
     End Enum
 
+    ''' <summary>Opens and closes the file as an ADODB.Connection does.</summary>
     Public Class OleDbConnection
         Private ReadOnly connectionString As String
-        Friend Sqlite As SqliteConnection
+        Friend ReadOnly File As New ADODB.Connection
 
         Public Sub New(ByVal connectionString As String)
             Me.connectionString = connectionString
         End Sub
 
         Public Sub Open()
-            Sqlite = ADODB.Connection.OpenSqlite(connectionString)
+            File.Open(connectionString)
         End Sub
 
         Public Sub Close()
-            If Sqlite IsNot Nothing Then Sqlite.Dispose()
-            Sqlite = Nothing
+            File.Close()
         End Sub
     End Class
 
@@ -50,7 +50,7 @@ Namespace Global.System.Data.OleDb
         End Sub
 
         Public Function ExecuteNonQuery() As Integer
-            Using cmd As New SqliteCommand(commandText, connection.Sqlite)
+            Using cmd As New SqliteCommand(commandText, connection.File.Sqlite)
                 For Each parameter As OleDbParameter In Parameters
                     cmd.Parameters.Add(New SqliteParameter With {.Value = parameter.Value})
                 Next
