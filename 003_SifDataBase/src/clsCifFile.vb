@@ -63,9 +63,10 @@ Public Class clsCifFile
     Public cifValue As CIFInfo
 
     ''' <summary>
-    ''' These hold the highest index used in the salesperson, dealer and charge arrays.
+    ''' These hold the highest index used in the salesperson, dealer and charge arrays; -1 means
+    ''' none were found, also when no CIF file is loaded.
     ''' </summary>
-    Public SalesManCnt, DealerCnt, AddChargeCnt As Integer
+    Public SalesManCnt As Integer = -1, DealerCnt As Integer = -1, AddChargeCnt As Integer = -1
 
     '//CIF Field format
     Public FW_HP As Integer = 50
@@ -286,7 +287,6 @@ Public Class clsCifFile
                                     ' case.
                                     sField = UCase(sInput.Substring(0, iCur))
                                     sValue = Trim(sInput.Substring(iCur))
-                                    If sValue IsNot Nothing Then sValue = ReplaceSingleQuotes(sValue)
                                     ' Keys are dispatched on their first letter. K, L, U and V
                                     ' only count when the second character is a digit, so "K=" is
                                     ' ignored.

@@ -313,7 +313,7 @@ Public Class clsSifFile
         SifRecords = 0
         ' The header path comes from strActiveSifPath at construction, and SIF_SF comes from
         ' strSifName, not from the file name passed to LoadSifInfo.
-        SifHeader.SIF_FP = ReplaceSingleQuotes(strActiveSifPath)
+        SifHeader.SIF_FP = strActiveSifPath
     End Sub
 
     ''' <summary>
@@ -342,12 +342,12 @@ Public Class clsSifFile
             sKey = ""
             ' Read from the "User Preferences" section of the ini file; empty when the entry is
             ' missing.
-            SifHeader.SIF_CNM = ReplaceSingleQuotes(cIniFile.GetString("User Preferences", "Company Name", ""))
+            SifHeader.SIF_CNM = cIniFile.GetString("User Preferences", "Company Name", "")
             ' -1 means no options yet. This is a running index across all records into
             ' total_order_ON and total_order_OD.
             SifTotalOptionCnt = -1
             Dim OFile As New clsFile
-            SifHeader.SIF_SF = ReplaceSingleQuotes(OFile.FileName(strSifName))
+            SifHeader.SIF_SF = OFile.FileName(strSifName)
             Try
                 While FSif.Peek <> -1
                     sReadLine = FSif.ReadLine()
@@ -356,7 +356,6 @@ Public Class clsSifFile
                         ' "pn=" matches "PN=". Only PN= values are uppercased when stored.
                         sValue = Trim(sReadLine.Substring(3))
                         sKey = UCase(sReadLine.Substring(0, 3))
-                        If sValue IsNot Nothing Then sValue = ReplaceSingleQuotes(sValue)
                     End If
                     Select Case sKey
                         Case "ST="

@@ -10,16 +10,19 @@ Public Class CreateSifDatabaseTests
         Assert.True(New clsMain().CreateSifDatabase(files.IniPath, files.SifPath))
 
         Assert.Equal(1L, files.Query("SELECT COUNT(*) FROM SifHeaders"))
-        Assert.Equal("Harbor Office Interiors", files.Query("SELECT Company_Name FROM SifHeaders WHERE SIF_ID = 1"))
+        ' Each apostrophe of the INI, SIF and CIF files is stored once.
+        Assert.Equal("Lund's Workplace", files.Query("SELECT Company_Name FROM SifHeaders WHERE SIF_ID = 1"))
         Assert.Equal("Conference Room", files.Query("SELECT File_Title FROM SifHeaders"))
         Assert.Equal(2L, files.Query("SELECT COUNT(*) FROM SifElements"))
         Assert.Equal("TSK100", files.Query("SELECT Part_Number FROM SifMaster WHERE Record_Number = '1'"))
         Assert.Equal("CHR200", files.Query("SELECT Part_Number FROM SifMaster WHERE Record_Number = '2'"))
+        Assert.Equal("6' task desk", files.Query("SELECT Part_Description FROM SifMaster WHERE Record_Number = '1'"))
         Assert.Equal(2L, files.Query("SELECT COUNT(*) FROM SifMaster"))
         Assert.Equal(3L, files.Query("SELECT COUNT(*) FROM SifElemOptions WHERE ITEM_ID = 1"))
         Assert.Equal("GR", files.Query("SELECT Option_Code FROM SifElemOptions WHERE ITEM_ID = 2"))
         Assert.Equal("Assembly required", files.Query("SELECT Option_Note_Description FROM SifElemNotes WHERE ITEM_ID = 1 AND Option_Note = 'NOTE1'"))
         Assert.Equal("PO-4411", files.Query("SELECT PO_Number FROM OrderInfoCIF"))
+        Assert.Equal("O'Neil Library", files.Query("SELECT Sold_Company FROM OrderInfoCIF"))
         Assert.Equal(2L, files.Query("SELECT COUNT(*) FROM SalesMan"))
         Assert.Equal("Harbor Office Interiors", files.Query("SELECT Service_Name FROM Dealer WHERE ID = 1"))
         Assert.Equal(3L, files.Query("SELECT COUNT(*) FROM AdditionalCharge"))
@@ -27,6 +30,18 @@ Public Class CreateSifDatabaseTests
         Assert.Equal(1L, files.Query("SELECT COUNT(*) FROM sifTotal"))
         Assert.Equal("1000.00", files.Query("SELECT Total_List_Price FROM sifTotal"))
         Assert.Equal("165", files.Query("SELECT Total_Additional_Charges FROM sifTotal"))
+    End Sub
+
+    <Fact>
+    Public Sub SifWithoutCifBesideItWritesOneEmptyOrderRow()
+        Dim files As New SifTestFiles
+        File.Delete(files.CifPath)
+
+        Assert.True(New clsMain().CreateSifDatabase(files.IniPath, files.SifPath))
+
+        Assert.Equal(1L, files.Query("SELECT COUNT(*) FROM OrderInfoCIF"))
+        Assert.Equal(0L, files.Query("SELECT COUNT(*) FROM SalesMan"))
+        Assert.Equal(0L, files.Query("SELECT COUNT(*) FROM Dealer"))
     End Sub
 
     <Fact>

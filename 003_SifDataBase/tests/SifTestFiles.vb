@@ -8,7 +8,7 @@ Public Class SifTestFiles
 
     Public Const Sif As String =
         "ST=Conference Room" & vbCrLf & "DT=12/15/2026" & vbCrLf & "TM=10:30" & vbCrLf &
-        "PN=tsk100" & vbCrLf & "PD=Task desk" & vbCrLf & "MC=ACM" & vbCrLf & "RN=1" & vbCrLf & "QT=2" & vbCrLf &
+        "PN=tsk100" & vbCrLf & "PD=6' task desk" & vbCrLf & "MC=ACM" & vbCrLf & "RN=1" & vbCrLf & "QT=2" & vbCrLf &
         "PL=450.00" & vbCrLf & "SP=300.00" & vbCrLf & "BP=240.00" & vbCrLf & "WT=85" & vbCrLf & "VO=12.5" & vbCrLf &
         "ON=W30" & vbCrLf & "OD=30 inch return" & vbCrLf & "OL=60.00" & vbCrLf &
         "ON=GR" & vbCrLf & "OD=Graphite finish" & vbCrLf & "OL=25.00" & vbCrLf &
@@ -25,7 +25,7 @@ Public Class SifTestFiles
         "K1=Dana Whitfield" & vbCrLf & "L1=S-204" & vbCrLf & "K2=Rui Costa" & vbCrLf & "L2=S-311" & vbCrLf &
         "U1=Harbor Office Interiors" & vbCrLf & "V1=D-88" & vbCrLf &
         "A1=125.00" & vbCrLf & "A1N=Freight" & vbCrLf & "A2=0" & vbCrLf & "A2N=Waived" & vbCrLf & "A3=40" & vbCrLf & "A3N=Installation" & vbCrLf &
-        "D1=Northwind Legal" & vbCrLf & "D2=400 Pier Street" & vbCrLf & "D3=Suite 12" & vbCrLf & "P1=Northwind Legal" & vbCrLf &
+        "D1=O'Neil Library" & vbCrLf & "D2=400 Pier Street" & vbCrLf & "D3=Suite 12" & vbCrLf & "P1=Northwind Legal" & vbCrLf &
         "TN=first" & vbCrLf & "TN=" & vbCrLf & "TN=after 6 pm" & vbCrLf & "TN=quietly" & vbCrLf & "SN=call" & vbCrLf & "SN=" & vbCrLf & "SN=ahead" & vbCrLf
 
     Public Sub New()
@@ -38,7 +38,7 @@ Public Class SifTestFiles
         File.WriteAllText(SifPath, Sif.Replace("PICTURE", PicturePath))
         File.WriteAllText(CifPath, Cif)
         File.WriteAllText(IniPath, "[Printer]" & vbCrLf & "ActiveDocument=" & SifPath & vbCrLf &
-                          "[User Preferences]" & vbCrLf & "Company Name=Harbor Office Interiors" & vbCrLf)
+                          "[User Preferences]" & vbCrLf & "Company Name=Lund's Workplace" & vbCrLf)
         File.WriteAllBytes(PicturePath, {137, 80, 78, 71, 1, 2, 3})
     End Sub
 
