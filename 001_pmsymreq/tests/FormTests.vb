@@ -60,6 +60,33 @@ Public Class FormTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' ACM's installed symbols are older than the stand-in's date, so a warning owned by a TopMost
+    ''' form comes up. It must belong to the form's own thread. A timer of this thread closes it.
+    ''' </summary>
+    <Fact>
+    Public Sub OutOfDateSymbolsAreWarnedOnTheFormsThread()
+        Dim warnings As Integer = 0
+        Using closer As New Timer With {.Interval = 100}, form As New frm_Main
+            AddHandler closer.Tick, Sub()
+                                        For Each box As Form In Application.OpenForms.Cast(Of Form).ToArray()
+                                            If box.Owner IsNot Nothing AndAlso box.Owner.TopMost Then
+                                                If Not box.InvokeRequired Then warnings += 1
+                                                box.Invoke(New MethodInvoker(AddressOf box.Close))
+                                            End If
+                                        Next
+                                    End Sub
+            closer.Start()
+            form.s = "/partpreview"
+            form.txtMFG.Text = "ACM"
+
+            form.Show()
+            WaitForUpdateCheck(form)
+        End Using
+
+        Assert.Equal(1, warnings)
+    End Sub
+
     <Fact>
     Public Sub UpdateCheckGetsTheServiceDateAndFindsTheInstalledSymbolsOlder()
         Dim webdate As String = frm_Main.getPHP("http://" & Service & "PMSymGetDate.php?a=ACM")
