@@ -54,7 +54,7 @@ namespace HM_Dynamic_Price_Broker
 
             WriteLineToStreamAndTrace("Log File created at path : " + logFilePath);
 
-            WriteLineToStreamAndTrace("Broker process started with Command Line as : " + Process.GetCurrentProcess().StartInfo.Arguments);
+            WriteLineToStreamAndTrace("Broker process started with Command Line as : " + Environment.CommandLine);
             
             String inputFolder = args[1]; // "D:\\INPUT"
             String preservedOutputFolder = args[2];// "D:\\OUTPUT"
@@ -94,7 +94,9 @@ namespace HM_Dynamic_Price_Broker
             String[] filesToProcess = Directory.GetFiles(inputFolder, inputFileNamePrefix + "*.txt.*");
 
             // The folder is scanned again after each file, so files that arrive while the job runs
-            // are also handled. The loop ends only when no matching file is left.
+            // are also handled. A file that could not be deleted is left out of later scans, so it
+            // is handled once. The loop ends when no other matching file is left.
+            List<String> undeletedFiles = new List<String>();
             while ((filesToProcess.Length > 0))
             {
                 String strFileToProcess = filesToProcess[0];
@@ -127,6 +129,7 @@ namespace HM_Dynamic_Price_Broker
                 catch (Exception exc)
                 {
                     WriteLineToStreamAndTrace("Error occured while trying to delete considered input file : " + exc.Message);
+                    undeletedFiles.Add(strFileToProcess);
                 }
 
                 if (strInputFileContents != null)
@@ -148,7 +151,7 @@ namespace HM_Dynamic_Price_Broker
 
                 }
 
-                filesToProcess = Directory.GetFiles(inputFolder, inputFileNamePrefix + "*.txt.*");
+                filesToProcess = Directory.GetFiles(inputFolder, inputFileNamePrefix + "*.txt.*").Except(undeletedFiles).ToArray();
             }
 
             WriteLineToStreamAndTrace("No more Input files for processing, hence closing.");
@@ -808,8 +811,8 @@ namespace HM_Dynamic_Price_Broker
             int noOfLogFilesToRetain = 100;
 
             // LogsToRetain comes from the executable's own config file, and 100 is used when the
-            // value is not a number.
-            if (!Int32.TryParse(ConfigurationManager.OpenExeConfiguration(Assembly.GetExecutingAssembly().Location).AppSettings.Settings["LogsToRetain"].Value, out noOfLogFilesToRetain))
+            // value is missing or not a number.
+            if (!Int32.TryParse(ConfigurationManager.OpenExeConfiguration(Assembly.GetExecutingAssembly().Location).AppSettings.Settings["LogsToRetain"]?.Value, out noOfLogFilesToRetain))
                 noOfLogFilesToRetain = 100;
 
             // Files are renamed from the highest number down, so no rename overwrites a file that
@@ -837,7 +840,8 @@ namespace HM_Dynamic_Price_Broker
                 }
                 catch (Exception exc)
                 {
-                    WriteLineToStreamAndTrace("Error during renaming of log file : " + exc.Message);
+                    // The log file is not open yet, so this goes to the trace alone.
+                    Trace.WriteLine("Error during renaming of log file : " + exc.Message);
                 }
             }
         }
@@ -892,8 +896,16 @@ namespace HM_Dynamic_Price_Broker
                 JavaScriptSerializer serializer = new JavaScriptSerializer();
                 serializer.MaxJsonLength = Int32.MaxValue;
 
-                dynamic outputParse = serializer.Deserialize<dynamic>(strContents);
+                dynamic outputParse = null;
 
+                // An empty or partly written file gives nothing to merge, and is overwritten.
+                try { outputParse = serializer.Deserialize<dynamic>(strContents); }
+                catch (Exception exc)
+                {
+                    WriteLineToStreamAndTrace("Existing output file couldn't be parsed : " + exc.Message);
+                }
+
+                if (outputParse != null)
                 foreach (dynamic output in outputParse)
                 {
                     KeyValuePair<string, dynamic> outputPair = output;
@@ -941,7 +953,7 @@ namespace HM_Dynamic_Price_Broker
         {
             // Every line is flushed straight away, so the log stays complete up to the last
             // written line even if the process stops abruptly.
-            line = "[" + DateTime.Now.ToString("dd-MMM-yyyy_hh-mm-ss.fff") + "]" + line;
+            line = "[" + DateTime.Now.ToString("dd-MMM-yyyy_HH-mm-ss.fff") + "]" + line;
 
             logWriter.WriteLine(line);
 

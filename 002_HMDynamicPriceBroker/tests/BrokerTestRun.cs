@@ -17,6 +17,8 @@ namespace HMDynamicPriceBroker.Tests
         public const string InputPrefix = "HM_DYN_PRICE_FETCH_INPUT";
         public readonly string Root, InputFolder, PreservedFolder, LogPath;
         public readonly string EndPoint;
+        /// <summary>A broker still running after this long is ended, and RunBroker gives -1.</summary>
+        public int TimeoutSeconds = 300;
         Process stub;
 
         public BrokerTestRun()
@@ -89,16 +91,23 @@ namespace HMDynamicPriceBroker.Tests
             start.EnvironmentVariables["MONO_IOMAP"] = "all";
             using (Process broker = Process.Start(start))
             {
-                broker.WaitForExit();
-                return broker.ExitCode;
+                if (broker.WaitForExit(TimeoutSeconds * 1000))
+                    return broker.ExitCode;
+                broker.Kill();
+                return -1;
             }
+        }
+
+        /// <summary>The dated output file of the payload in the given folder.</summary>
+        public static string OutputPath(string folder)
+        {
+            return folder + "HM_DYN_PRICE_FETCH_OUTPUT_0123456789_" + DateTime.Now.ToString("dd-MM-yyyy") + ".txt";
         }
 
         /// <summary>The dated output file of the payload in the given folder, parsed.</summary>
         public Dictionary<string, object> Output(string folder)
         {
-            string path = folder + "HM_DYN_PRICE_FETCH_OUTPUT_0123456789_" + DateTime.Now.ToString("dd-MM-yyyy") + ".txt";
-            return (Dictionary<string, object>)new JavaScriptSerializer().DeserializeObject(File.ReadAllText(path));
+            return (Dictionary<string, object>)new JavaScriptSerializer().DeserializeObject(File.ReadAllText(OutputPath(folder)));
         }
 
         public static Dictionary<string, object> Entry(Dictionary<string, object> output, string key)

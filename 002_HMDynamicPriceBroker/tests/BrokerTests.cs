@@ -1,4 +1,6 @@
+using System.Diagnostics;
 using System.IO;
+using System.Text.RegularExpressions;
 using Xunit;
 using static HMDynamicPriceBroker.Tests.BrokerTestRun;
 
@@ -86,6 +88,66 @@ namespace HMDynamicPriceBroker.Tests
                 Assert.Equal("old 9", File.ReadAllText(Path.Combine(run.Root, "broker10.log")));
                 Assert.False(File.Exists(Path.Combine(run.Root, "broker11.log")));
                 Assert.Contains("Log File created", File.ReadAllText(run.LogPath));
+            }
+        }
+
+        [Fact]
+        public void InputFileThatCannotBeDeletedIsPricedOnceAndTheRunEnds()
+        {
+            using (BrokerTestRun run = new BrokerTestRun())
+            {
+                run.StartStub();
+                run.WriteInput("1", Request(Item(1, "FIL300")));
+                string input = Directory.GetFiles(run.InputFolder)[0];
+                // The immutable attribute stops even root from deleting the file.
+                Process.Start("chattr", "+i \"" + input + "\"").WaitForExit();
+                run.TimeoutSeconds = 60;
+                try
+                {
+                    Assert.Equal(0, run.RunBroker());
+                }
+                finally
+                {
+                    Process.Start("chattr", "-i \"" + input + "\"").WaitForExit();
+                }
+
+                Assert.True(File.Exists(input));
+                Assert.Single(Regex.Matches(File.ReadAllText(run.LogPath), "Input file found"));
+                Assert.Equal("320.00", Entry(run.Output(run.PreservedFolder), "N_FIL300")["ListPrice"]);
+            }
+        }
+
+        [Fact]
+        public void EmptyOrPartlyWrittenOutputFileIsReplacedWithTheNewPrices()
+        {
+            using (BrokerTestRun run = new BrokerTestRun())
+            {
+                run.StartStub();
+                File.WriteAllText(OutputPath(run.InputFolder), "");
+                File.WriteAllText(OutputPath(run.PreservedFolder), "{\"N_TSK100\":{\"ReturnCode\"");
+                run.WriteInput("1", Request(Item(1, "FIL300")));
+
+                Assert.Equal(0, run.RunBroker());
+
+                foreach (string folder in new[] { run.InputFolder, run.PreservedFolder })
+                    Assert.Equal("320.00", Entry(run.Output(folder), "N_FIL300")["ListPrice"]);
+            }
+        }
+
+        [Fact]
+        public void LogThatCannotBeShiftedStillLetsTheInputBeHandled()
+        {
+            using (BrokerTestRun run = new BrokerTestRun())
+            {
+                // A folder under a numbered log's name makes the rename onto it fail.
+                File.WriteAllText(Path.Combine(run.Root, "broker2.log"), "old 2");
+                Directory.CreateDirectory(Path.Combine(run.Root, "broker3.log"));
+                run.WriteInput("1", Request(Item(1, "TSK100")));
+
+                Assert.Equal(0, run.RunBroker());
+
+                Assert.Empty(Directory.GetFiles(run.InputFolder, InputPrefix + "*"));
+                Assert.Contains("No more Input files", File.ReadAllText(run.LogPath));
             }
         }
 
