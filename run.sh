@@ -59,11 +59,14 @@ run_tests() {
   need_display
   export SYMBOL_RECORD=$SCRATCH/symbol-requests.txt
   start_symbol_service
-  local passed=0 failed=0 status=0 dll line home
+  local passed=0 failed=0 status=0 dll line home hide
   for dll in $TESTS; do
     # A home of its own keeps the tests' registry entries (Mono keeps them under ~/.mono) and temp files apart.
     home=$(mktemp -d -p "$SCRATCH")
-    HOME=$home TMPDIR=$home mono "$XUNIT" "$dll" -noshadow > "$SCRATCH/xunit.out" 2>&1 || status=1
+    # SifDataBase reports its errors in message boxes: run without a display, one fails its test
+    # at once instead of waiting unseen.
+    case $dll in 003_*) hide="-u DISPLAY" ;; *) hide="" ;; esac
+    HOME=$home TMPDIR=$home env $hide mono "$XUNIT" "$dll" -noshadow > "$SCRATCH/xunit.out" 2>&1 || status=1
     cat "$SCRATCH/xunit.out"
     line=$(grep -E "Total: [0-9]+" "$SCRATCH/xunit.out" | tail -1) || status=1
     passed=$((passed + $(sed -E 's/.*Total: ([0-9]+), Errors: ([0-9]+), Failed: ([0-9]+), Skipped: ([0-9]+).*/\1-\2-\3-\4/' <<<"$line")))

@@ -368,6 +368,7 @@ Public Class clsCifFile
                                                                 ' already filled.
                                                                 AddChargeCnt = CInt(sField.Substring(1, 2))
                                                                 ReDim Preserve cifValue.CIF_AX(AddChargeCnt)
+                                                                ReDim Preserve cifValue.CIF_AXN(AddChargeCnt)
                                                                 totalAdditionalCharge += CDbl(sValue)
                                                                 sValue = sValue
                                                                 cifValue.CIF_AX(AddChargeCnt) = sValue
@@ -387,6 +388,7 @@ Public Class clsCifFile
                                                                 sValue = IIf(sValue.Length > 0, sValue, "0.00")
                                                                 AddChargeCnt = CInt(sField.Substring(1, 1))
                                                                 ReDim Preserve cifValue.CIF_AX(AddChargeCnt)
+                                                                ReDim Preserve cifValue.CIF_AXN(AddChargeCnt)
                                                                 totalAdditionalCharge += CDbl(sValue)
                                                                 sValue = sValue
                                                                 cifValue.CIF_AX(AddChargeCnt) = sValue
@@ -528,8 +530,9 @@ Public Class clsCifFile
                     If AddChargeCnt > 0 Then
                         ' The listing starts at index 1, so a charge keyed 0 is never listed. Zero
                         ' charges are left out, but AX_X and AXN_X grow together, so line n of one
-                        ' matches line n of the other. For charges 1=10.00, 2=0.00 and 3=5, the
-                        ' list shows two lines, for charges 1 and 3.
+                        ' matches line n of the other; a charge with no description line gets an
+                        ' empty one. For charges 1=10.00, 2=0.00 and 3=5, the list shows two lines,
+                        ' for charges 1 and 3.
                         For fld = 1 To AddChargeCnt
                             sTemp = cifValue.CIF_AX(fld)
                             dTemp = CDbl(sTemp)
@@ -552,6 +555,8 @@ Public Class clsCifFile
                 ' Any failure while parsing is shown in a message box and is not passed on to the
                 ' caller.
                 MsgBox(ex.Message & vbCr & ex.ToString, MsgBoxStyle.Information, "Load CIF error")
+            Finally
+                oCifRead.Close()
             End Try
         End If
 

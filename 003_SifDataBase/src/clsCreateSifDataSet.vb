@@ -99,7 +99,9 @@ Public Class clsCreateSifDataSet
                     adoKey = New ADOX.Key
 
                     With adoKey
-                        .Name = "ForeignKeyOpt"
+                        ' Relationship names are unique in the whole database; the option table
+                        ' has "ForeignKeyOpt".
+                        .Name = "ForeignKeyCatalog"
                         .Type = ADOX.KeyTypeEnum.adKeyForeign
                         ' The related table must already be in the catalog when this table is
                         ' appended, or the append throws and the method returns False.
@@ -1085,44 +1087,51 @@ Public Class clsCreateSifDataSet
         Return bAns
     End Function
     ''' <summary>
-    ''' This method has no Try block. An exception from opening the connection, reading a file or
-    ''' running the insert goes straight to the caller.
+    ''' Returns True when every picture was inserted. An exception from opening the connection,
+    ''' reading a file or running the insert goes to the caller; the connection and the file are
+    ''' closed either way.
     ''' </summary>
     Public Function insertImage(ByVal tblName As String) As Boolean
         OleDbConn = New OleDbConnection(strDbSource)
         OleDbConn.Open()
-        With cSif
-            For i As Integer = 0 To .SifRecords
-                Dim img As String = .SifValue(i).SIF_IM
-                Dim fs As FileStream
-                ' A record with an empty picture path, or a path to a file that does not exist, is
-                ' skipped silently and adds no row.
-                If img <> "" Then
-                    If File.Exists(img) Then
-                        fs = New FileStream(img, FileMode.Open, FileAccess.Read, FileShare.Read)
-                        Dim r As StreamReader
-                        r = New StreamReader(fs)
-                        Dim b As Byte()
-                        ' The ReDim upper bound is inclusive, so the array holds exactly fs.Length
-                        ' bytes: a 2048-byte file gives b(2047), which has 2048 elements.
-                        ReDim b(fs.Length - 1)
-                        fs.Read(b, 0, fs.Length)
-                        ' Each picture is inserted as a new row with only the Pictures column set.
-                        ' It is not written into the row that InsertValueIntoSIFMasterTable
-                        ' created for the same record.
-                        SQLstr = "INSERT INTO " & tblName & " (Pictures) VALUES(?)"
-                        OleDbComm = New OleDbCommand(SQLstr, OleDbConn)
-                        ' OLE DB matches "?" placeholders by position, not by name, so "@Pic" is
-                        ' only a label. Parameters must be added in the same order as the
-                        ' placeholders. The bytes are bound as a parameter rather than pasted into
-                        ' the text, so they need no quoting.
-                        OleDbComm.Parameters.Add("@Pic", OleDbType.Binary, CInt(fs.Length)).Value = b
-                        OleDbComm.ExecuteNonQuery()
+        Try
+            With cSif
+                For i As Integer = 0 To .SifRecords
+                    Dim img As String = .SifValue(i).SIF_IM
+                    Dim fs As FileStream
+                    ' A record with an empty picture path, or a path to a file that does not exist, is
+                    ' skipped silently and adds no row.
+                    If img <> "" Then
+                        If File.Exists(img) Then
+                            fs = New FileStream(img, FileMode.Open, FileAccess.Read, FileShare.Read)
+                            Dim r As StreamReader
+                            r = New StreamReader(fs)
+                            Using r
+                                Dim b As Byte()
+                                ' The ReDim upper bound is inclusive, so the array holds exactly fs.Length
+                                ' bytes: a 2048-byte file gives b(2047), which has 2048 elements.
+                                ReDim b(fs.Length - 1)
+                                fs.Read(b, 0, fs.Length)
+                                ' Each picture is inserted as a new row with only the Pictures column set.
+                                ' It is not written into the row that InsertValueIntoSIFMasterTable
+                                ' created for the same record.
+                                SQLstr = "INSERT INTO " & tblName & " (Pictures) VALUES(?)"
+                                OleDbComm = New OleDbCommand(SQLstr, OleDbConn)
+                                ' OLE DB matches "?" placeholders by position, not by name, so "@Pic" is
+                                ' only a label. Parameters must be added in the same order as the
+                                ' placeholders. The bytes are bound as a parameter rather than pasted into
+                                ' the text, so they need no quoting.
+                                OleDbComm.Parameters.Add("@Pic", OleDbType.Binary, CInt(fs.Length)).Value = b
+                                OleDbComm.ExecuteNonQuery()
+                            End Using
+                        End If
                     End If
-                End If
-            Next
-        End With
-        OleDbConn.Close()
+                Next
+            End With
+        Finally
+            OleDbConn.Close()
+        End Try
+        Return True
     End Function
     Public Function InsertValueIntoSIFMasterTable(ByVal tblName As String) As Boolean
         OleDbConn = New OleDbConnection(strDbSource)

@@ -5,15 +5,16 @@ Public Class clsMain
     Private cSpecialFolder As New clsSpecialFolders
 
     ''' <summary>
-    ''' Creates an empty Jet database file from the connection string. Only a COM failure is caught,
-    ''' and its message goes to strErr for the caller's message box. The catalog reference is
-    ''' dropped either way.
+    ''' Creates an empty Jet database file from the connection string and closes the connection the
+    ''' catalog opened on it. Only a COM failure is caught, and its message goes to strErr for the
+    ''' caller's message box. The catalog reference is dropped either way.
     ''' </summary>
     Private Function CreateAccessDatabase(ByVal dbSource As String) As Boolean
 
         adoCAT = New ADOX.Catalog
         Try
             adoCAT.Create(dbSource)
+            adoCAT.ActiveConnection.Close()
             CreateAccessDatabase = True
         Catch Excep As System.Runtime.InteropServices.COMException
             CreateAccessDatabase = False
@@ -183,6 +184,7 @@ Public Class clsMain
             CreatAllTables = False
             Exit Function
         End If
+        CreatAllTables = True
 
     End Function
 

@@ -351,11 +351,14 @@ Public Class clsSifFile
             Try
                 While FSif.Peek <> -1
                     sReadLine = FSif.ReadLine()
-                    If sReadLine.Length > 0 Then
+                    If sReadLine.Length > 2 Then
                         ' Everything after the 3-character key, trimmed. The key is uppercased, so
                         ' "pn=" matches "PN=". Only PN= values are uppercased when stored.
                         sValue = Trim(sReadLine.Substring(3))
                         sKey = UCase(sReadLine.Substring(0, 3))
+                    Else
+                        ' A line too short for a key is skipped, not taken as the line before.
+                        sKey = ""
                     End If
                     Select Case sKey
                         Case "ST="
@@ -599,6 +602,9 @@ Public Class clsSifFile
                         ' _V lists.
                         Case "OD="
                             If chksift = True Then GoTo nextrec
+                            If SifValue(rec).SifOptionCnt < 0 Then
+                                GoTo nextrec
+                            End If
                             SifValue(rec).SIF_OD(SifValue(rec).SifOptionCnt) = sValue
                             If SifValue(rec).SIF_OD_H = "" Then
                                 SifValue(rec).SIF_OD_H = sValue
@@ -641,6 +647,9 @@ Public Class clsSifFile
                             End If
                         Case "AD="
                             If chksift = True Then GoTo nextrec
+                            If SifValue(rec).SifOptionCnt < 0 Then
+                                GoTo nextrec
+                            End If
                             SifValue(rec).SIF_AD(SifValue(rec).SifOptionCnt) = sValue
                             If SifValue(rec).SIF_AD_H = "" Then
                                 SifValue(rec).SIF_AD_H = sValue
@@ -654,8 +663,8 @@ Public Class clsSifFile
                             End If
                         Case "OG="
                             If chksift = True Then GoTo nextrec
-                            ' OG= and OL= are ignored until an ON= or AN= line has opened a slot
-                            ' in this record.
+                            ' OD=, AD=, OG= and OL= are ignored until an ON= or AN= line has
+                            ' opened a slot in this record.
                             If SifValue(rec).SifOptionCnt < 0 Then
                                 GoTo nextrec
                             End If
@@ -1042,7 +1051,9 @@ nextrec:
     Public Sub ConvertImage(ByVal Filename As String, ByVal DesiredFormat As System.Drawing.Imaging.ImageFormat, ByVal NewFilename As String)
 
         Try
-            Image.FromFile(Filename).Save(NewFilename, DesiredFormat)
+            Using source As Image = Image.FromFile(Filename)
+                source.Save(NewFilename, DesiredFormat)
+            End Using
         Catch ex As Exception
             Throw ex
         End Try

@@ -51,7 +51,7 @@ Public Class CreateSifDatabaseTests
         Dim tables As New clsCreateSifDataSet
 
         Assert.True(tables.CreateSifCatalogTable("SifCatalog"))
-        tables.insertImage(strSIFMasterTable)
+        Assert.True(tables.insertImage(strSIFMasterTable))
 
         Assert.Equal(0L, files.Query("SELECT COUNT(*) FROM SifCatalog"))
         Assert.Equal(File.ReadAllBytes(files.PicturePath), files.Query("SELECT Pictures FROM SifMaster WHERE Record_Number IS NULL"))
@@ -154,6 +154,18 @@ Public Class CifFileTests
         Assert.Equal("after 6 pm quietly ", cif.cifValue.CIF_TN)
         Assert.Equal("call  ahead ", cif.cifValue.CIF_SN)
         Assert.Equal("165", cSif.SifTotal.Sif_TotalAdd)
+    End Sub
+
+    <Fact>
+    Public Sub ChargeWithoutItsDescriptionLineIsListedWithAnEmptyOne()
+        Dim files As New SifTestFiles
+        cSif = New clsSifFile
+        File.WriteAllText(files.CifPath, SifTestFiles.Cif.Replace("A3N=Installation" & vbCrLf, ""))
+
+        Dim cif As New clsCifFile(files.CifPath)
+
+        Assert.Equal(currencySymbol & "125.00" & vbNewLine & currencySymbol & "40", cif.cifValue.CIF_AX_X)
+        Assert.Equal("Freight" & vbNewLine, cif.cifValue.CIF_AXN_X)
     End Sub
 
     <Fact>

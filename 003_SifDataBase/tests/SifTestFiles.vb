@@ -8,7 +8,7 @@ Public Class SifTestFiles
 
     Public Const Sif As String =
         "ST=Conference Room" & vbCrLf & "DT=12/15/2026" & vbCrLf & "TM=10:30" & vbCrLf &
-        "PN=tsk100" & vbCrLf & "PD=6' task desk" & vbCrLf & "MC=ACM" & vbCrLf & "RN=1" & vbCrLf & "QT=2" & vbCrLf &
+        "PN=tsk100" & vbCrLf & vbCrLf & "PD=6' task desk" & vbCrLf & "MC=ACM" & vbCrLf & "RN=1" & vbCrLf & "QT=2" & vbCrLf &
         "PL=450.00" & vbCrLf & "SP=300.00" & vbCrLf & "BP=240.00" & vbCrLf & "WT=85" & vbCrLf & "VO=12.5" & vbCrLf &
         "ON=W30" & vbCrLf & "OD=30 inch return" & vbCrLf & "OL=60.00" & vbCrLf &
         "ON=GR" & vbCrLf & "OD=Graphite finish" & vbCrLf & "OL=25.00" & vbCrLf &

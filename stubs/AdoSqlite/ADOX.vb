@@ -19,9 +19,14 @@ Namespace ADOX
     Public Class Catalog
         Public ActiveConnection As ADODB.Connection
 
-        ''' <summary>Makes the empty database file that the connection string's Data Source names.</summary>
+        ''' <summary>
+        ''' Makes the empty database file that the connection string's Data Source names, and opens
+        ''' it as the ActiveConnection.
+        ''' </summary>
         Public Sub Create(ByVal ConnectionString As String)
             SqliteConnection.CreateFile(ADODB.Connection.DataSource(ConnectionString))
+            ActiveConnection = New ADODB.Connection
+            ActiveConnection.Open(ConnectionString)
         End Sub
 
         Public ReadOnly Property Tables() As Tables
