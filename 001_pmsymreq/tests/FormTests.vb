@@ -81,7 +81,10 @@ Public Class FormTests
             form.txtMFG.Text = "ACM"
 
             form.Show()
-            WaitForUpdateCheck(form)
+            Dim until As Date = Now.AddSeconds(30)
+            While warnings = 0 AndAlso Now < until
+                Application.DoEvents()
+            End While
         End Using
 
         Assert.Equal(1, warnings)
