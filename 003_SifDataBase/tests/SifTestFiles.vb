@@ -6,6 +6,7 @@ Public Class SifTestFiles
     Public ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "sif-test-" & Guid.NewGuid().ToString("N"))
     Public ReadOnly IniPath, SifPath, CifPath, PicturePath As String
 
+    ''' <summary>The blank line after the first PN= line must be skipped, not read as that line again.</summary>
     Public Const Sif As String =
         "ST=Conference Room" & vbCrLf & "DT=12/15/2026" & vbCrLf & "TM=10:30" & vbCrLf &
         "PN=tsk100" & vbCrLf & vbCrLf & "PD=6' task desk" & vbCrLf & "MC=ACM" & vbCrLf & "RN=1" & vbCrLf & "QT=2" & vbCrLf &
