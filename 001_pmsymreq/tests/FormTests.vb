@@ -30,9 +30,14 @@ Public Class FormTests
     End Sub
 
     Private Shared Sub WaitForUpdateCheck(ByVal form As frm_Main)
+        WaitUntil(Function() Not form.BackgroundWorker1.IsBusy)
+    End Sub
+
+    ''' <summary>Handles this thread's messages until done holds, for 30 seconds at most.</summary>
+    Private Shared Sub WaitUntil(ByVal done As Func(Of Boolean))
         Dim until As Date = Now.AddSeconds(30)
-        While form.BackgroundWorker1.IsBusy AndAlso Now < until
-            System.Windows.Forms.Application.DoEvents()
+        While Not done() AndAlso Now < until
+            Application.DoEvents()
         End While
     End Sub
 
@@ -81,10 +86,7 @@ Public Class FormTests
             form.txtMFG.Text = "ACM"
 
             form.Show()
-            Dim until As Date = Now.AddSeconds(30)
-            While warnings = 0 AndAlso Now < until
-                Application.DoEvents()
-            End While
+            WaitUntil(Function() warnings > 0)
         End Using
 
         Assert.Equal(1, warnings)
