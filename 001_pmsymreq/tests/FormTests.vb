@@ -50,7 +50,7 @@ Public Class FormTests
             key.SetValue("Email Address", "ann@lee.example")
         End Using
         Using form As New frm_Main
-            form.s = "/partpreview"
+            form.commandSwitch = "/partpreview"
             form.txtMFG.Text = "HAW"
 
             form.Show()
@@ -82,7 +82,7 @@ Public Class FormTests
                                         Next
                                     End Sub
             closer.Start()
-            form.s = "/partpreview"
+            form.commandSwitch = "/partpreview"
             form.txtMFG.Text = "ACM"
 
             form.Show()
