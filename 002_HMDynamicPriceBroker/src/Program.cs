@@ -164,8 +164,6 @@ namespace HM_Dynamic_Price_Broker
         {
             WriteLineToStreamAndTrace("Input Json max set size : " + setSize);
 
-            DynamicPricingMethods dynPriceMethods = new DynamicPricingMethods();
-
             String strResult = DynamicPricingMethods.getPriceForLineItems(strInputFileContents, dynPriceAPIEndPoint);
 
             // The timeout marker file and the switch to breakout size 10 happen only once per
@@ -271,7 +269,7 @@ namespace HM_Dynamic_Price_Broker
             {
                 foreach (dynamic input in inputParse)
                 {                    
-                    KeyValuePair<string, dynamic> lineItemPair = (KeyValuePair<string, dynamic>)input; 
+                    KeyValuePair<string, dynamic> lineItemPair = input;
 
                     if (lineItemPair.Key == "OrderLineItemList")
                     {
@@ -589,7 +587,7 @@ namespace HM_Dynamic_Price_Broker
             Dictionary<string, dynamic> preservedDynPriceSet = new Dictionary<string, dynamic>();
             ReadExistingPriceSetFromFile(preservedDynPriceSet, preservedStrOutputFileName);
 
-            bool isDynPriceModuleBusy = false;
+            bool isEffectiveDateNotSupported = false;
 
             if (inputParse != null && outputParse != null)
             {
@@ -604,7 +602,7 @@ namespace HM_Dynamic_Price_Broker
                         // Supported" answer, and the per-item results are skipped.
                         if (output.Key == "ReturnCode" && output.Value.ToString() == "94")
                         {
-                            isDynPriceModuleBusy = true;
+                            isEffectiveDateNotSupported = true;
 
                             #region init output response 
 
@@ -691,7 +689,7 @@ namespace HM_Dynamic_Price_Broker
 
             // Replies are matched to requests by LineItemNumber, but they are stored under the
             // product key.
-            if (!isDynPriceModuleBusy && inputParse != null && outputParse != null)
+            if (!isEffectiveDateNotSupported && inputParse != null && outputParse != null)
             {
                 foreach (KeyValuePair<string, dynamic> request in inputParse) //Inputs Parsing will yield only one iteration
                 {
