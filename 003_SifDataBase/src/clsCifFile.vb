@@ -370,7 +370,6 @@ Public Class clsCifFile
                                                                 ReDim Preserve cifValue.CIF_AX(AddChargeCnt)
                                                                 ReDim Preserve cifValue.CIF_AXN(AddChargeCnt)
                                                                 totalAdditionalCharge += CDbl(sValue)
-                                                                sValue = sValue
                                                                 cifValue.CIF_AX(AddChargeCnt) = sValue
                                                             Case "N"
                                                                 ' A two-digit description is stored only when the
@@ -390,7 +389,6 @@ Public Class clsCifFile
                                                                 ReDim Preserve cifValue.CIF_AX(AddChargeCnt)
                                                                 ReDim Preserve cifValue.CIF_AXN(AddChargeCnt)
                                                                 totalAdditionalCharge += CDbl(sValue)
-                                                                sValue = sValue
                                                                 cifValue.CIF_AX(AddChargeCnt) = sValue
                                                             Case "N"
                                                                 ' A single-digit description is stored only when the

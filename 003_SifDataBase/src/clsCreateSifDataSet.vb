@@ -1,5 +1,4 @@
 Imports System.IO
-Imports SifAndCifFormat
 Imports System.Data.OleDb
 
 

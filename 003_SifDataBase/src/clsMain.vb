@@ -49,82 +49,82 @@ Public Class clsMain
     ''' step title and returns False without running later steps. This sequence has no vertical
     ''' option table or additional charge table, both of which CreateSifDatabase builds.
     ''' </summary>
-    Private Function CreatAllTables() As Boolean
+    Private Function CreateAllTables() As Boolean
         Dim cSql As New clsCreateSifDataSet
         If Not cSql.CreateSifHeadTable(strSifHeadTable) Then
             MsgBox(strErr, MsgBoxStyle.Information, "Create Sif Head Table Failed")
-            CreatAllTables = False
+            CreateAllTables = False
             Exit Function
         End If
         If Not cSql.InsertValueIntoHeadTable(strSifHeadTable) Then
             MsgBox(strErr, MsgBoxStyle.Information, "Insert Sif Head Info error")
-            CreatAllTables = False
+            CreateAllTables = False
             Exit Function
         End If
 
         If Not cSql.CreateSifElementTable(strElementTable) Then
             MsgBox(strErr, MsgBoxStyle.Information, "Create SIF Element Table Failed")
-            CreatAllTables = False
+            CreateAllTables = False
             Exit Function
         End If
         If Not cSql.InsertValueIntoSIFElementTable(strElementTable) Then
             MsgBox(strErr, MsgBoxStyle.Information, "Insert Sif Elements error")
-            CreatAllTables = False
+            CreateAllTables = False
             Exit Function
         End If
 
 
         If Not cSql.CreateSifMasterTable(strSIFMasterTable) Then
             MsgBox(strErr, MsgBoxStyle.Information, "Create SIF Element Table Failed")
-            CreatAllTables = False
+            CreateAllTables = False
             Exit Function
         End If
         If Not cSql.InsertValueIntoSIFMasterTable(strSIFMasterTable) Then
             MsgBox(strErr, MsgBoxStyle.Information, "Insert Sif Elements error")
-            CreatAllTables = False
+            CreateAllTables = False
             Exit Function
         End If
 
         If Not cSql.CreateSifOptionTable(strSifOptionTable) Then
             MsgBox(strErr, MsgBoxStyle.Information, "Create Option Table Failed")
-            CreatAllTables = False
+            CreateAllTables = False
             Exit Function
         End If
         If Not cSql.InsertValueIntoOptionTable(strSifOptionTable) Then
             MsgBox(strErr, MsgBoxStyle.Information, "Insert options error")
-            CreatAllTables = False
+            CreateAllTables = False
             Exit Function
         End If
 
         If Not cSql.CreateSifNoteTable(strSifNoteTable) Then
             MsgBox(strErr, MsgBoxStyle.Information, "Create Option Notes Table Failed")
-            CreatAllTables = False
+            CreateAllTables = False
             Exit Function
         End If
         If Not cSql.InsertValueIntoNoteTable(strSifNoteTable) Then
             MsgBox(strErr, MsgBoxStyle.Information, "Insert option notes error")
-            CreatAllTables = False
+            CreateAllTables = False
             Exit Function
         End If
         If Not cSql.CreateSifLongOptionTable(strSifLongOptionTable) Then
             MsgBox(strErr, MsgBoxStyle.Information, "Create Long Option Table Failed")
-            CreatAllTables = False
+            CreateAllTables = False
             Exit Function
         End If
         If Not cSql.InsertValueIntoLongOptionTable(strSifLongOptionTable) Then
             MsgBox(strErr, MsgBoxStyle.Information, " Error - Insert Long Options Value")
-            CreatAllTables = False
+            CreateAllTables = False
             Exit Function
         End If
 
         If Not cSql.CreateSifLongNoteTable(strSifLongNoteTable) Then
             MsgBox(strErr, MsgBoxStyle.Information, "Create Long Option Notes Table Failed")
-            CreatAllTables = False
+            CreateAllTables = False
             Exit Function
         End If
         If Not cSql.InsertValueIntoLongNoteTable(strSifLongNoteTable) Then
             MsgBox(strErr, MsgBoxStyle.Information, " Error - Insert Long Notes Value")
-            CreatAllTables = False
+            CreateAllTables = False
             Exit Function
         End If
 
@@ -134,57 +134,57 @@ Public Class clsMain
         cCif = New clsCifFile(strCifPath)
         If Not cSql.CreateCifTable(strCifTable) Then
             MsgBox(strErr, MsgBoxStyle.Information, "Create CIF Table Failed")
-            CreatAllTables = False
+            CreateAllTables = False
             Exit Function
         End If
         If Not cSql.InsertValueIntoCifTable(strCifTable) Then
             MsgBox(strErr, MsgBoxStyle.Information, " Error - Insert Order Value")
-            CreatAllTables = False
+            CreateAllTables = False
             Exit Function
         End If
         If Not cSql.CreateCifMasterTable(strCIFMasterTable) Then
             MsgBox(strErr, MsgBoxStyle.Information, "Create CIF Table Failed")
-            CreatAllTables = False
+            CreateAllTables = False
             Exit Function
         End If
         If Not cSql.InsertValueIntoCifMasterTable(strCIFMasterTable) Then
             MsgBox(strErr, MsgBoxStyle.Information, " Error - Insert Order Value")
-            CreatAllTables = False
+            CreateAllTables = False
             Exit Function
         End If
         If Not cSql.CreateCifSalesManTable(strCifSalesManTable) Then
             MsgBox(strErr, MsgBoxStyle.Information, "Create Salesman Table Failed")
-            CreatAllTables = False
+            CreateAllTables = False
             Exit Function
         End If
 
         If Not cSql.InsertValueIntoCifsalesmanTable(strCifSalesManTable) Then
             MsgBox(strErr, MsgBoxStyle.Information, " Error - Insert  Salesman Info Value")
-            CreatAllTables = False
+            CreateAllTables = False
             Exit Function
         End If
 
         If Not cSql.CreateCifDealerTable(strCifDealerTable) Then
             MsgBox(strErr, MsgBoxStyle.Information, "Create Dealer Table Failed")
-            CreatAllTables = False
+            CreateAllTables = False
             Exit Function
         End If
         If Not cSql.InsertValueIntoCifDealerTable(strCifDealerTable) Then
             MsgBox(strErr, MsgBoxStyle.Information, " Error - Insert  Dealer Info Value")
-            CreatAllTables = False
+            CreateAllTables = False
             Exit Function
         End If
         If Not cSql.CreateSifTotalTable(strSifTotalTable) Then
             MsgBox(strErr, MsgBoxStyle.Information, "Create Sif Total Table Failed")
-            CreatAllTables = False
+            CreateAllTables = False
             Exit Function
         End If
         If Not cSql.InsertValueIntoSifTotalTable(strSifTotalTable) Then
             MsgBox(strErr, MsgBoxStyle.Information, " Error - Insert Total Value")
-            CreatAllTables = False
+            CreateAllTables = False
             Exit Function
         End If
-        CreatAllTables = True
+        CreateAllTables = True
 
     End Function
 
@@ -338,7 +338,7 @@ Public Class clsMain
                 'Create Option Vertical Table
                 If Not bolFailed Then
                     ' The vertical option table is built after the long option table and before
-                    ' the long note table; CreatAllTables has no such step.
+                    ' the long note table; CreateAllTables has no such step.
                     If Not cSql.CreateSifOptionTable_VerticalView(strSifVerticalOptionTable) Then
                         MsgBox(strErr, MsgBoxStyle.Information, "Create Option V Table Failed")
                         bolFailed = True
@@ -421,7 +421,7 @@ Public Class clsMain
                 End If
                 'create additional charge table
                 If Not bolFailed Then
-                    ' Only this sequence builds the additional charge table; CreatAllTables does
+                    ' Only this sequence builds the additional charge table; CreateAllTables does
                     ' not.
                     If Not cSql.CreateCifAddChargeTable(strCifAddChargeTable) Then
                         MsgBox(strErr, MsgBoxStyle.Information, "Create Additional Charge Table Failed")

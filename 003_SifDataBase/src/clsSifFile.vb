@@ -327,7 +327,7 @@ Public Class clsSifFile
 
         Dim rec As Integer = -1
 
-        Dim chksift As Boolean = False
+        Dim inSubtotal As Boolean = False
 
         Dim i As Integer = -1
 
@@ -368,14 +368,14 @@ Public Class clsSifFile
                         Case "TM="
                             SifHeader.SIF_TM = sValue
                         Case "PN="
-                            ' A SUBTOTAL part does not create a record. chksift makes every part
+                            ' A SUBTOTAL part does not create a record. inSubtotal makes every part
                             ' field up to the next PN= line be skipped, while total lines (TL=,
                             ' TP= and the like) are still read.
                             If sValue = "SUBTOTAL" Then
                                 sifSubTotalCount += 1
-                                chksift = True
+                                inSubtotal = True
                             Else
-                                chksift = False
+                                inSubtotal = False
                                 ' rec starts at -1, so the first PN= line creates record 0.
                                 ' SIF_Item is the 1-based position, the same number
                                 ' CheckNumberValue reports.
@@ -386,16 +386,16 @@ Public Class clsSifFile
                                 SifValue(rec).SifOptionCnt = -1
                             End If
                         Case "SN="
-                            If chksift = True Then GoTo nextrec
+                            If inSubtotal = True Then GoTo nextrec
                             SifValue(rec).SIF_SN = sValue
                         Case "NE="
-                            If chksift = True Then GoTo nextrec
+                            If inSubtotal = True Then GoTo nextrec
                             SifValue(rec).SIF_NE = sValue
                         Case "NL="
-                            If chksift = True Then GoTo nextrec
+                            If inSubtotal = True Then GoTo nextrec
                             SifValue(rec).SIF_NL = sValue
                         Case "TC="
-                            If chksift = True Then GoTo nextrec
+                            If inSubtotal = True Then GoTo nextrec
                             If sValue <> "" Then
                                 ' TC, PL and OL values that fail the check fall back to 0 without
                                 ' a message. QT, S-, SP, P%, BP and DD failures show a message and
@@ -409,63 +409,63 @@ Public Class clsSifFile
                                 SifValue(rec).SIF_TC = 0
                             End If
                         Case "EC="
-                            If chksift = True Then GoTo nextrec
+                            If inSubtotal = True Then GoTo nextrec
                             SifValue(rec).SIF_EC = sValue
                         Case "DE="
-                            If chksift = True Then GoTo nextrec
+                            If inSubtotal = True Then GoTo nextrec
                             SifValue(rec).SIF_DE = sValue
                         Case "RN="
-                            If chksift = True Then GoTo nextrec
+                            If inSubtotal = True Then GoTo nextrec
                             SifValue(rec).SIF_Record = sValue
                         Case "PC="
-                            If chksift = True Then GoTo nextrec
+                            If inSubtotal = True Then GoTo nextrec
                             SifValue(rec).SIF_PC = sValue
                         Case "WT="
-                            If chksift = True Then GoTo nextrec
+                            If inSubtotal = True Then GoTo nextrec
                             ' An empty weight or volume becomes "0.00", so CDec in
                             ' CalculateTotalValue gets a number.
                             SifValue(rec).SIF_WT = IIf(sValue <> "", sValue, "0.00")
                         Case "VO="
-                            If chksift = True Then GoTo nextrec
+                            If inSubtotal = True Then GoTo nextrec
                             SifValue(rec).SIF_VO = IIf(sValue <> "", sValue, "0.00")
                         Case "T1=" ' read SIF 2
-                            If chksift = True Then GoTo nextrec
+                            If inSubtotal = True Then GoTo nextrec
                             SifValue(rec).SIF_T1 = sValue
                         Case "TG=" 'Read SIF 4
-                            If chksift = True Then GoTo nextrec
+                            If inSubtotal = True Then GoTo nextrec
                             SifValue(rec).SIF_T1 = sValue
                         Case "T2=" 'Read SIF 2
-                            If chksift = True Then GoTo nextrec
+                            If inSubtotal = True Then GoTo nextrec
                             SifValue(rec).SIF_T2 = sValue
                         Case "GC=" ' Read SIF 4
-                            If chksift = True Then GoTo nextrec
+                            If inSubtotal = True Then GoTo nextrec
                             SifValue(rec).SIF_T2 = sValue
                         Case "T3="
-                            If chksift = True Then GoTo nextrec
+                            If inSubtotal = True Then GoTo nextrec
                             SifValue(rec).SIF_T3 = sValue
                         Case "T4="
-                            If chksift = True Then GoTo nextrec
+                            If inSubtotal = True Then GoTo nextrec
                             SifValue(rec).SIF_T4 = sValue
                         Case "T5="
-                            If chksift = True Then GoTo nextrec
+                            If inSubtotal = True Then GoTo nextrec
                             SifValue(rec).SIF_T5 = sValue
                         Case "PD="
-                            If chksift = True Then GoTo nextrec
+                            If inSubtotal = True Then GoTo nextrec
                             SifValue(rec).SIF_PD = sValue
                         Case "PE="
-                            If chksift = True Then GoTo nextrec
+                            If inSubtotal = True Then GoTo nextrec
                             SifValue(rec).SIF_PE = sValue
                         Case "MD="
-                            If chksift = True Then GoTo nextrec
+                            If inSubtotal = True Then GoTo nextrec
                             SifValue(rec).SIF_MD = sValue
                         Case "ED="
-                            If chksift = True Then GoTo nextrec
+                            If inSubtotal = True Then GoTo nextrec
                             SifValue(rec).SIF_ED = sValue
                         Case "MC="
-                            If chksift = True Then GoTo nextrec
+                            If inSubtotal = True Then GoTo nextrec
                             SifValue(rec).SIF_MC = sValue
                         Case "QT="
-                            If chksift = True Then GoTo nextrec
+                            If inSubtotal = True Then GoTo nextrec
                             If sValue <> "" Then
                                 If CheckNumberValue(sKey, sValue, rec) = False Then
                                     ' Loading stops here. Finally still closes the reader, but
@@ -479,10 +479,10 @@ Public Class clsSifFile
                                 SifValue(rec).SIF_QT = "0"
                             End If
                         Case "QC="
-                            If chksift = True Then GoTo nextrec
+                            If inSubtotal = True Then GoTo nextrec
                             SifValue(rec).SIF_QC = sValue
                         Case "PL="
-                            If chksift = True Then GoTo nextrec
+                            If inSubtotal = True Then GoTo nextrec
                             If sValue <> "" Then
                                 If CheckNumberValue(sKey, sValue, rec, False) = False Then
                                     SifValue(rec).SIF_PL = "0"
@@ -494,19 +494,19 @@ Public Class clsSifFile
                                 SifValue(rec).SIF_PL = "0"
                             End If
                         Case "LL="
-                            If chksift = True Then GoTo nextrec
+                            If inSubtotal = True Then GoTo nextrec
                             SifValue(rec).SIF_LL = sValue
                         Case "TK="
-                            If chksift = True Then GoTo nextrec
+                            If inSubtotal = True Then GoTo nextrec
                             SifValue(rec).SIF_TK = sValue
                         Case "KW="
-                            If chksift = True Then GoTo nextrec
+                            If inSubtotal = True Then GoTo nextrec
                             SifValue(rec).SIF_KW = sValue
                         Case "PZ="
-                            If chksift = True Then GoTo nextrec
+                            If inSubtotal = True Then GoTo nextrec
                             SifValue(rec).SIF_PZ = sValue
                         Case "S-="
-                            If chksift = True Then GoTo nextrec
+                            If inSubtotal = True Then GoTo nextrec
                             If sValue <> "" Then
                                 If CheckNumberValue(sKey, sValue, rec) = False Then
                                     SifValue(rec).SIF_SM = "0"
@@ -518,7 +518,7 @@ Public Class clsSifFile
                                 SifValue(rec).SIF_SM = "0"
                             End If
                         Case "SP=" 'read sif 4
-                            If chksift = True Then GoTo nextrec
+                            If inSubtotal = True Then GoTo nextrec
                             If sValue <> "" Then
                                 If CheckNumberValue(sKey, sValue, rec) = False Then
                                     SifValue(rec).SIF_SP = "0"
@@ -530,7 +530,7 @@ Public Class clsSifFile
                                 SifValue(rec).SIF_SP = "0"
                             End If
                         Case "P%="
-                            If chksift = True Then GoTo nextrec
+                            If inSubtotal = True Then GoTo nextrec
                             If sValue <> "" Then
                                 If CheckNumberValue(sKey, sValue, rec) = False Then
                                     SifValue(rec).SIF_PP = "0"
@@ -542,7 +542,7 @@ Public Class clsSifFile
                                 SifValue(rec).SIF_PP = "0"
                             End If
                         Case "BP=" 'read sif 2
-                            If chksift = True Then GoTo nextrec
+                            If inSubtotal = True Then GoTo nextrec
                             If sValue <> "" Then
                                 If CheckNumberValue(sKey, sValue, rec) = False Then
                                     SifValue(rec).SIF_BP = "0"
@@ -554,7 +554,7 @@ Public Class clsSifFile
                                 SifValue(rec).SIF_BP = "0"
                             End If
                         Case "DD="
-                            If chksift = True Then GoTo nextrec
+                            If inSubtotal = True Then GoTo nextrec
                             If sValue <> "" Then
                                 If CheckNumberValue(sKey, sValue, rec) = False Then
                                     SifValue(rec).SIF_DISC = "0"
@@ -566,12 +566,12 @@ Public Class clsSifFile
                                 SifValue(rec).SIF_DISC = "0"
                             End If
                         Case "TA="
-                            If chksift = True Then GoTo nextrec
+                            If inSubtotal = True Then GoTo nextrec
                             ' Only the exact value "1" counts as taxable. Anything else, including
                             ' an empty value, gives "False".
                             SifValue(rec).SIF_TA = IIf(sValue = "1", "True", "False")
                         Case "ON="
-                            If chksift = True Then GoTo nextrec
+                            If inSubtotal = True Then GoTo nextrec
                             SifValue(rec).SifOptionCnt += 1
                             SifTotalOptionCnt += 1
                             ReDim Preserve SifValue(rec).SIF_ON(SifValue(rec).SifOptionCnt)
@@ -601,7 +601,7 @@ Public Class clsSifFile
                         ' next ON= overwrites the array entry but is still appended to the _H and
                         ' _V lists.
                         Case "OD="
-                            If chksift = True Then GoTo nextrec
+                            If inSubtotal = True Then GoTo nextrec
                             If SifValue(rec).SifOptionCnt < 0 Then
                                 GoTo nextrec
                             End If
@@ -621,7 +621,7 @@ Public Class clsSifFile
                         ' one index sequence. The matching total_order_ON slot stays Nothing; the
                         ' sort turns it into a space and the total list skips it.
                         Case "AN="
-                            If chksift = True Then GoTo nextrec
+                            If inSubtotal = True Then GoTo nextrec
                             SifValue(rec).SifOptionCnt += 1
                             SifTotalOptionCnt += 1
                             ReDim Preserve SifValue(rec).SIF_ON(SifValue(rec).SifOptionCnt)
@@ -646,7 +646,7 @@ Public Class clsSifFile
                                 SifValue(rec).SIF_AN_V &= vbCrLf & sValue
                             End If
                         Case "AD="
-                            If chksift = True Then GoTo nextrec
+                            If inSubtotal = True Then GoTo nextrec
                             If SifValue(rec).SifOptionCnt < 0 Then
                                 GoTo nextrec
                             End If
@@ -662,7 +662,7 @@ Public Class clsSifFile
                                 SifValue(rec).SIF_AD_V &= vbCrLf & sValue
                             End If
                         Case "OG="
-                            If chksift = True Then GoTo nextrec
+                            If inSubtotal = True Then GoTo nextrec
                             ' OD=, AD=, OG= and OL= are ignored until an ON= or AN= line has
                             ' opened a slot in this record.
                             If SifValue(rec).SifOptionCnt < 0 Then
@@ -680,7 +680,7 @@ Public Class clsSifFile
                                 SifValue(rec).SIF_OG_V &= vbCrLf & sValue
                             End If
                         Case "OL="
-                            If chksift = True Then GoTo nextrec
+                            If inSubtotal = True Then GoTo nextrec
                             If SifValue(rec).SifOptionCnt < 0 Then
                                 GoTo nextrec
                             End If
@@ -703,13 +703,13 @@ Public Class clsSifFile
                                 SifValue(rec).SIF_OL_V &= vbCrLf & sValue
                             End If
                         Case "IM="
-                            If chksift = True Then GoTo nextrec
+                            If inSubtotal = True Then GoTo nextrec
                             SifValue(rec).SIF_IM = sValue
                         Case "CM="
-                            If chksift = True Then GoTo nextrec
+                            If inSubtotal = True Then GoTo nextrec
                             SifValue(rec).SIF_CM = sValue
                         Case "CG="
-                            If chksift = True Then GoTo nextrec
+                            If inSubtotal = True Then GoTo nextrec
                             SifValue(rec).SIF_CG = sValue
 
                             'Total Area
@@ -743,8 +743,6 @@ nextrec:
             Dim ONLen As Integer
             Dim ODLen As Integer
             Dim bLen As Integer
-
-            Dim MyFont = New Font("Arial", 10, FontStyle.Regular)
 
             Dim SPC As Integer = 5
             f_end = SifRecords
@@ -1012,7 +1010,7 @@ nextrec:
         Next
         ONString = Nothing
     End Sub
-    Function RemoveDups(ByVal strings() As String, ByVal tmpAray2() As String) As String()
+    Function RemoveDups(ByVal strings() As String, ByVal descriptions() As String) As String()
 
 
         '            Assume 'strings' has already been sorted.
@@ -1021,7 +1019,7 @@ nextrec:
         Dim i, j As Integer
         ' Requires at least one element. The first entry is always kept.
         strArray(0) = strings(0)   '                             Initialize first element.
-        strArrayOD(0) = tmpAray2(0)
+        strArrayOD(0) = descriptions(0)
         j = 0
         For i = 1 To UBound(strings)
             ' Compares against the last kept code, not the previous input. Only adjacent equal
@@ -1030,18 +1028,18 @@ nextrec:
             If strArray(j) <> strings(i) Then '                         And check for duplicate.
                 j = j + 1
                 strArray(j) = strings(i)
-                strArrayOD(j) = tmpAray2(i)
+                strArrayOD(j) = descriptions(i)
             End If
         Next
 
         ReDim Preserve strArray(j)
-        ' tmpAray2 refers to the caller's array, so these element writes reach the caller's
+        ' descriptions refers to the caller's array, so these element writes reach the caller's
         ' ODString. The ReDim below resizes only this local reference, so the caller's array keeps
         ' its old length with the kept descriptions moved to the front.
-        For i = 0 To UBound(tmpAray2)
-            tmpAray2(i) = strArrayOD(i)
+        For i = 0 To UBound(descriptions)
+            descriptions(i) = strArrayOD(i)
         Next
-        ReDim Preserve tmpAray2(j)
+        ReDim Preserve descriptions(j)
         RemoveDups = strArray
     End Function
     ''' <summary>
