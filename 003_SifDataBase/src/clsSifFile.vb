@@ -738,16 +738,16 @@ nextrec:
             SifRecords = rec
 
             '=== Calculate ON OD field width ====='
-            Dim ffend As Integer
+            Dim maxONLen As Integer
             Dim f_end As Integer
             Dim ONLen As Integer
             Dim ODLen As Integer
-            Dim bLen As Integer
+            Dim maxODLen As Integer
 
             Dim SPC As Integer = 5
             f_end = SifRecords
-            ffend = 0
-            bLen = 0
+            maxONLen = 0
+            maxODLen = 0
             Dim ONStr As String
             Dim ODStr As String
             Dim format_ONOD As String
@@ -757,12 +757,12 @@ nextrec:
                         ONStr = SifValue(i).SIF_ON(j)
                         If ONStr <> "" Then
                             ONLen = ONStr.Length
-                            If ONLen > ffend Then ffend = ONLen
+                            If ONLen > maxONLen Then maxONLen = ONLen
                         End If
                     Next j
                 End If
             Next i
-            bLen = 0
+            maxODLen = 0
             ODLen = 0
             For i = 0 To f_end
                 If SifValue(i).SifOptionCnt >= 0 Then
@@ -770,7 +770,7 @@ nextrec:
                         ODStr = SifValue(i).SIF_OD(j)
                         If ODStr <> "" Then
                             ODLen = ODStr.Length
-                            If ODLen > bLen Then bLen = ODLen
+                            If ODLen > maxODLen Then maxODLen = ODLen
                         End If
                     Next j
                 End If
@@ -779,8 +779,8 @@ nextrec:
             ' Left-aligned columns sized to the longest code and description plus SPC. For
             ' example, a 6-character longest code and a 20-character longest description give
             ' "{0,-11}{1,-25}".
-            Dim grp1 As String = "{0,-" & (ffend + SPC).ToString & "}"
-            Dim grp2 As String = "{1,-" & (bLen + SPC).ToString & "}"
+            Dim grp1 As String = "{0,-" & (maxONLen + SPC).ToString & "}"
+            Dim grp2 As String = "{1,-" & (maxODLen + SPC).ToString & "}"
             format_ONOD = grp1 & grp2
             For i = 0 To f_end
                 If SifValue(i).SifOptionCnt >= 0 Then
@@ -1060,18 +1060,18 @@ nextrec:
         Dim ONStr As String
         Dim i As Integer
         Dim f_end As Integer
-        Dim ffend As Integer
+        Dim maxONLen As Integer
         Dim ONLen As Integer
 
         f_end = SifRecords
-        ffend = 0
+        maxONLen = 0
         ONLen = 0
         For i = 1 To f_end
             If SifValue(i).SifOptionCnt >= 0 Then
                 For j = 1 To SifValue(i).SifOptionCnt
                     ONStr = SifValue(i).SIF_ON(j)
                     ONLen = Trim(ONStr).Length
-                    If ONLen > ffend Then ffend = ONLen
+                    If ONLen > maxONLen Then maxONLen = ONLen
                 Next j
             End If
         Next i
