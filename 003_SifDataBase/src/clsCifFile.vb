@@ -256,7 +256,6 @@ Public Class clsCifFile
                 If System.IO.File.ReadAllLines(sCifFile).GetLength(0) = 0 Then
                     Me.cifValue.CIF_RD = Date.Today.ToString("d")
                     Me.cifValue.CIF_RI = Date.Today.ToString("d")
-                    oCifRead.Close()
                     Exit Sub
                 End If
 
@@ -547,8 +546,6 @@ Public Class clsCifFile
                         Next
                     End If
                 End If
-
-                oCifRead.Close()
             Catch ex As Exception
                 ' Any failure while parsing is shown in a message box and is not passed on to the
                 ' caller.
